@@ -58,6 +58,91 @@ Public Class Main
     End Sub
 
     ''' <summary>
+    ''' Finds the root folder (a folder given as the first argument wins), sets the paths, reads
+    ''' the saved settings out of config.zip and the logging switches from the database, then
+    ''' starts the scan timer.
+    ''' </summary>
+    Private Sub Main_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If Directory.Exists(Constants.PROGRAM_FILES_PATH_x86) Then
+            Constants.ROOT_FOLDER = Constants.PROGRAM_FILES_PATH_x86
+        Else
+            Constants.ROOT_FOLDER = Constants.PROGRAM_FILES_PATH_NOx86
+        End If
+        If My.Application.CommandLineArgs.Count > 0 AndAlso Directory.Exists(My.Application.CommandLineArgs(0)) Then
+            Constants.ROOT_FOLDER = My.Application.CommandLineArgs(0).TrimEnd("\"c, "/"c) & "\"
+        End If
+
+        Dim serviceFolder As String = Constants.ROOT_FOLDER & "DorroTo\EmailCSV Service\"
+        ConfigFile = serviceFolder & "config.zip"
+        ConfigFileBAK = serviceFolder & "config.zip.bak"
+        ConfigFileTXT = serviceFolder & "config.txt"
+        LogFilePath = serviceFolder & "logs\"
+        LogsFolder = Directory.CreateDirectory(LogFilePath)
+        LogFileName = LogFilePath & "Scheduled_Reports" & Format(Now, "_MM_dd_yyyy") & ".log"
+        zipExeFileName = Constants.ROOT_FOLDER & "7-Zip\7z.exe"
+
+        If File.Exists(ConfigFile) = True Then
+            Dim BasicProcessInfo As New ProcessStartInfo
+            BasicProcessInfo.FileName = zipExeFileName
+            BasicProcessInfo.WorkingDirectory = Constants.ROOT_FOLDER & "DorroTo\EmailCSV Service"
+            BasicProcessInfo.Arguments() = " e config.zip -y -pZIP_PASSWORD_PLACEHOLDER config.txt"
+            BasicProcessInfo.WindowStyle = ProcessWindowStyle.Hidden
+            Process.Start(BasicProcessInfo).WaitForExit()
+
+            For Each line As String In File.ReadAllLines(ConfigFileTXT)
+                Dim value As String = line.Substring(line.IndexOf("=") + 1)
+                Select Case line.Substring(0, line.IndexOf("="))
+                    Case "sendemails"
+                        chkSendEmails.Checked = (value = "1")
+                    Case "senderemail"
+                        txtSenderEmail.Text = value
+                        senderEmail = value
+                    Case "password"
+                        txtPassword.Text = value
+                        senderPassword = value
+                    Case "smtpserver"
+                        txtSMTPserver.Text = value
+                        smtpServer = value
+                    Case "portnumber"
+                        txtPortNumber.Text = value
+                        portNumber = Val(value)
+                    Case "weblinkport"
+                        txtWeblinkPortNumber.Text = value
+                        weblinkPortNumber = Val(value)
+                    Case "returnemail"
+                        txtReturnAddress.Text = value
+                        returnemail = value
+                    Case "deliverytime"
+                        sendDeliveryTime = Today.Add(TimeSpan.Parse(value))
+                        DeliveryTime.Value = sendDeliveryTime
+                    Case "usessl"
+                        useSSL.Checked = (value = "1")
+                        doSSL = useSSL.Checked
+                    Case "interval"
+                        scanInterval.Value = Val(value)
+                        Constants.TIMER_INTERVAL = CLng(scanInterval.Value * Constants.ONE_MINUTE_IN_MILLISECONDS)
+                End Select
+            Next
+            File.Delete(ConfigFileTXT)
+        End If
+
+        Dim dbgDB As Integer, dbgLine As Integer, dbgTimer As Integer, dbgMiles As Integer
+        DataAccess.getSettings(dbgDB, dbgLine, dbgTimer, dbgMiles)
+        DEBUG_MODE_DB = (dbgDB = 1)
+        DEBUG_MODE_LINE_DETAIL = (dbgLine = 1)
+        DEBUG_MODE_TIMER_FIRE = (dbgTimer = 1)
+        DEBUG_MODE_KEY_MILESTONES = (dbgMiles = 1)
+        chkDataAccess.Checked = DEBUG_MODE_DB
+        chkLineDetails.Checked = DEBUG_MODE_LINE_DETAIL
+        chkTimer.Checked = DEBUG_MODE_TIMER_FIRE
+        chkMilestones.Checked = DEBUG_MODE_KEY_MILESTONES
+
+        localTimer = New System.Windows.Forms.Timer
+        localTimer.Interval = Constants.TIMER_INTERVAL
+        localTimer.Start()
+    End Sub
+
+    ''' <summary>
     ''' One scan per tick. The timer is stopped while a scan runs and restarted in the Finally with
     ''' Constants.TIMER_INTERVAL, so an interval changed by Save applies from the next restart.
     ''' </summary>
