@@ -19,7 +19,7 @@ if ! pgrep -x fbguard >/dev/null; then
   echo "alter user sysdba password 'YOUR_DB_PASSWORD'; commit;" |
     isql-fb -q -user SYSDBA /var/lib/firebird/3.0/system/security3.fdb
   mkdir -p /run/firebird3.0 && chown firebird:firebird /run/firebird3.0
-  su -s /bin/sh firebird -c "/usr/sbin/fbguard -daemon -forever"
+  su -s /bin/sh firebird -c "/usr/sbin/fbguard -daemon -forever" </dev/null >/dev/null 2>&1
   for _ in $(seq 30); do (exec 3<>/dev/tcp/127.0.0.1/3050) 2>/dev/null && break; sleep 1; done
 fi
 # openDB opens ROOT & "DorroTo\WebLink\System.3\_WEBLINK.FDB": an alias of that name.
@@ -35,6 +35,7 @@ fi
 mkdir -p "${root}DorroTo/EmailCSV Service" "${root}DorroTo/WebLink" "${root}7-Zip"
 ln -sf "$(command -v 7z)" "${root}7-Zip/7z.exe"
 if [ ! "${root}DorroTo/WebLink.exe" -nt stubs/WebLink/bin/Debug/net48/WebLink.exe ]; then
+  rm -f "${root}DorroTo/WebLink.exe"
   mkbundle --simple --machine-config /etc/mono/4.5/machine.config --config /etc/mono/config \
     -o "${root}DorroTo/WebLink.exe" stubs/WebLink/bin/Debug/net48/WebLink.exe >/dev/null
 fi

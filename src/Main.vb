@@ -403,10 +403,10 @@ Public Class Main
                                         'inbetween dates that are not day=1 or day=16
                                         'make sure we don't send twice per month??
                                         Dim lastMidMonth As New Date(Now.Year, Now.Month, 1)
-                                        ' On days 2 to 15 the cutoff is the 16th of this month;
-                                        ' from the 17th it is the 1st. A last send before the
+                                        ' On days 2 to 15 the cutoff is the 1st of this month;
+                                        ' from the 17th it is the 16th. A last send before the
                                         ' cutoff makes the row due with 16 days.
-                                        If middayofMonth >= Now.Day Then
+                                        If middayofMonth < Now.Day Then
                                             lastMidMonth = New Date(Now.Year, Now.Month, middayofMonth)
                                         End If
 
@@ -421,7 +421,7 @@ Public Class Main
                                     'and end of this month 7 days prior to the 1st day of the next month
                                     ' get a start of month, fast forward 7 days,  get days per month of 7-back far, and that is the number of days to process
                                     bIsTimerTestToSend = SelectingFlaggedReports <> 0 _
-                                    Or (lastSend.Date < Now.Date) And (lastSend.Month < Now.Month)
+                                    Or (lastSend.Date < Now.Date) And (lastSend.Month < Now.Month Or lastSend.Year < Now.Year)
 
                                     ' The 1st of this month minus 7 days falls in the previous
                                     ' month, so the day count is that month's length, e.g. 28 or
@@ -632,6 +632,9 @@ Public Class Main
             ' are skipped.
             portNumber = txtPortNumber.Text
             returnemail = txtReturnAddress.Text
+            weblinkPortNumber = txtWeblinkPortNumber.Text
+            doSSL = useSSL.Checked
+            sendDeliveryTime = DeliveryTime.Value
 
             'NOTE: archieve BACKUPS as weblink may read it in at the same time we try to delete it here.
             If File.Exists(ConfigFile) = True Then

@@ -56,7 +56,7 @@ Module Reports
                                       CType(ex.Response, HttpWebResponse).StatusCode = HttpStatusCode.NotFound
             Return "Report " & reportName & " does not exist"
         Catch ex As Exception
-            Return "Report " & reportName & " for user " & userId.ToString & " failed: " & ex.Message
+            Return "Report " & reportName & " for user " & userId.ToString & " failed: " & ex.GetBaseException().Message
         End Try
     End Function
 

@@ -27,6 +27,7 @@ Module TestRoot
         For Each saved As String In Directory.GetFiles(ServiceFolder, "config.*")
             File.Delete(saved)
         Next
+        If Directory.Exists(Root & "archive") Then Directory.Delete(Root & "archive", True)
         Execute("DELETE FROM CSV_SUBSCRIPTIONS")
         Execute("DELETE FROM USERS")
         Execute("UPDATE CSV_SUBSCRIPTIONS_SETTINGS SET DEBUG_DATA_ACCESS = 0, DEBUG_TIMER = 0, DEBUG_LINE_DETAIL = 0, DEBUG_MILESTONES = 0")
@@ -81,21 +82,22 @@ Module TestRoot
     End Sub
 
     ''' <summary>
-    ''' Opens the form with a scan every half second, mailing through the local mail server and
-    ''' fetching from the WebLink stand-in, with sales.csv the one report it holds.
+    ''' Opens the form and saves settings that mail through the local mail server and fetch from
+    ''' the WebLink stand-in, with sales.csv the one report it holds; the scan runs every half second.
     ''' </summary>
     Public Function StartScan() As Main
         File.WriteAllText(Root & "DorroTo/WebLink/sales.csv", "region,total" & vbLf & "north,12" & vbLf)
         Constants.TIMER_INTERVAL = 500
         Dim form As Main = MainForm()
         form.Show()
-        Main.smtpServer = "127.0.0.1"
-        Main.portNumber = 2525
-        Main.weblinkPortNumber = 80
-        Main.senderEmail = "reports@example.test"
-        Main.senderPassword = "secret"
-        Main.returnemail = "replies@example.test"
-        Main.sendDeliveryTime = Nothing
+        form.txtSenderEmail.Text = "reports@example.test"
+        form.txtPassword.Text = "secret"
+        form.txtSMTPserver.Text = "127.0.0.1"
+        form.txtPortNumber.Text = "2525"
+        form.txtReturnAddress.Text = "replies@example.test"
+        form.DeliveryTime.Value = Today
+        form.saveButton.PerformClick()
+        Constants.TIMER_INTERVAL = 500
         Return form
     End Function
 

@@ -12,7 +12,7 @@ Module WebLink
 
     Sub Main()
         Dim port As String = If(Environment.GetEnvironmentVariable("WEBLINK_PORT"), "80")
-        Dim folder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WebLink")
+        Dim folder As String = Path.Combine(Path.GetDirectoryName(Process.GetCurrentProcess().MainModule.FileName), "WebLink")
         Dim listener As New HttpListener
         listener.Prefixes.Add("http://localhost:" & port & "/")
         listener.Start()
