@@ -69,7 +69,7 @@ Public Class Main
             Constants.ROOT_FOLDER = Constants.PROGRAM_FILES_PATH_NOx86
         End If
         If My.Application.CommandLineArgs.Count > 0 AndAlso Directory.Exists(My.Application.CommandLineArgs(0)) Then
-            Constants.ROOT_FOLDER = My.Application.CommandLineArgs(0).TrimEnd("\"c, "/"c) & "\"
+            Constants.ROOT_FOLDER = My.Application.CommandLineArgs(0).TrimEnd("\"c, "/"c) & Path.DirectorySeparatorChar
         End If
 
         Dim serviceFolder As String = Constants.ROOT_FOLDER & "DorroTo\EmailCSV Service\"
