@@ -85,9 +85,16 @@ Public Class Main
             Dim BasicProcessInfo As New ProcessStartInfo
             BasicProcessInfo.FileName = zipExeFileName
             BasicProcessInfo.WorkingDirectory = Constants.ROOT_FOLDER & "DorroTo\EmailCSV Service"
-            BasicProcessInfo.Arguments() = " e config.zip -y -pZIP_PASSWORD_PLACEHOLDER config.txt"
+            BasicProcessInfo.Arguments() = " e config.zip -y config.txt"
             BasicProcessInfo.WindowStyle = ProcessWindowStyle.Hidden
-            Process.Start(BasicProcessInfo).WaitForExit()
+            ' With no -p, 7-Zip asks for the password on its input, where no process list shows it.
+            BasicProcessInfo.UseShellExecute = False
+            BasicProcessInfo.CreateNoWindow = True
+            BasicProcessInfo.RedirectStandardInput = True
+            Dim archiver As Process = Process.Start(BasicProcessInfo)
+            archiver.StandardInput.WriteLine("ZIP_PASSWORD_PLACEHOLDER")
+            archiver.StandardInput.Close()
+            archiver.WaitForExit()
 
             For Each line As String In File.ReadAllLines(ConfigFileTXT)
                 Dim value As String = line.Substring(line.IndexOf("=") + 1)
@@ -432,9 +439,10 @@ Public Class Main
 
                                 Case 90.0               'is end-of-quarter
                                     'and end of the quarter are the 15th of July, Oct, Jan, and April
+                                    ' Once in each of these months: the last send must be before its 1st.
                                     bIsTimerTestToSend = SelectingFlaggedReports <> 0 Or (Now.Month = 1 Or Now.Month = 4 _
                                         Or Now.Month = 7 Or Now.Month = 10) _
-                                        And lastSend.Date < Now.Date
+                                        And lastSend.Date < New Date(Now.Year, Now.Month, 1)
                                     ' Length of the current month, e.g. 31 in January.
                                     iNumberOfDaysToGet = DateTime.DaysInMonth(Now.Year, Now.Month)
 
@@ -445,15 +453,15 @@ Public Class Main
 
                             Dim email_address_is_DBNULL As Boolean = IsDBNull(myReader.GetValue(5))
                             If (bIsTimerTestToSend = True) Then
-                                ' The conditions are joined by Or, so any one of them being true
-                                ' is enough to call sendReport.
+                                ' With emailing off the report is only run; else the user needs an
+                                ' address and every mail setting must be filled in.
                                 If (bOnlyReportsToRun1 = True) Or
-                         email_address_is_DBNULL = False Or
+                         (email_address_is_DBNULL = False And Not (
                          senderPassword = "" Or
                          senderEmail = "" Or
                          smtpServer = "" Or
                          portNumber < 0 Or portNumber > 65532 Or
-                         returnemail = "" Then
+                         returnemail = "")) Then
 
                                     If DEBUG_MODE_LINE_DETAIL = True Then
                                         System.IO.File.AppendAllText(LogFileName, Format(Now, "hh:mm:sst").ToLower & ": Sending on port #" & portNumber & " on " & smtpServer & vbCrLf)
@@ -512,7 +520,9 @@ Public Class Main
             System.IO.File.AppendAllText(LogFileName, Format(Now, "hh:mm:sst").ToLower & ":" & System.Environment.NewLine)
 
         Catch ex As Exception
-            ' Any error ends this tick's scan; the Finally still restarts the timer.
+            ' Any error ends this tick's scan: the connection is closed here, and the Finally still
+            ' restarts the timer.
+            If mainDBconnection IsNot Nothing Then mainDBconnection.Close()
             System.IO.File.AppendAllText(LogFileName, Format(Now, "hh:mm:sst").ToLower & ": Error in TimerFireEvent" & System.Environment.NewLine)
             System.IO.File.AppendAllText(LogFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.ToString & System.Environment.NewLine)
         Finally
@@ -649,9 +659,16 @@ Public Class Main
             'this block of code to deal with compression of file
             BasicProcessInfo.FileName = zipExeFileName
             BasicProcessInfo.WorkingDirectory = Constants.ROOT_FOLDER & "DorroTo\EmailCSV Service"
-            BasicProcessInfo.Arguments() = " a config.zip -y -pZIP_PASSWORD_PLACEHOLDER config.txt"
+            BasicProcessInfo.Arguments() = " a config.zip -y -p config.txt"
             BasicProcessInfo.WindowStyle = ProcessWindowStyle.Hidden
+            ' -p with no value makes 7-Zip read the password from its input, where no process list
+            ' shows it.
+            BasicProcessInfo.UseShellExecute = False
+            BasicProcessInfo.CreateNoWindow = True
+            BasicProcessInfo.RedirectStandardInput = True
             Dim Proc As Process = Process.Start(BasicProcessInfo)
+            Proc.StandardInput.WriteLine("ZIP_PASSWORD_PLACEHOLDER")
+            Proc.StandardInput.Close()
             ' Waiting keeps the Finally from deleting config.txt before the archiver has read it.
             Proc.WaitForExit()
         Catch ex As Exception

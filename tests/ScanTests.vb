@@ -51,6 +51,7 @@ Public Class ScanTests
         AddSubscription(6, 1, "sales.csv", Constants.MONTHLY, Today.AddYears(-1))
         AddSubscription(7, 1, "sales.csv", Constants.MONTHLY, New Date(Now.Year, Now.Month, 1))
         AddSubscription(8, 1, "sales.csv", Constants.QUARTERLY, longAgo)
+        AddSubscription(9, 1, "sales.csv", Constants.QUARTERLY, New Date(Now.Year, Now.Month, 1))
         StartScan().chkSendEmails.Checked = False
 
         Assert.True(WaitFor(Function() Stamped(1) AndAlso Stamped(4) AndAlso Stamped(6)))
@@ -59,6 +60,7 @@ Public Class ScanTests
         Assert.Equal(Now.Day = 1 OrElse Now.Day = 16, Stamped(5))
         Assert.False(Stamped(7))
         Assert.Equal(Now.Month Mod 3 = 1, Stamped(8))
+        Assert.False(Stamped(9))
     End Sub
 
     <Fact>

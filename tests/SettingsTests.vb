@@ -84,6 +84,7 @@ Public Class SettingsTests
         form.txtPortNumber.Text = "2525"
         form.txtReturnAddress.Text = "replies@example.test"
         form.scanInterval.Value = 2
+        form.DeliveryTime.Value = Today.AddHours(6)
         form.saveButton.PerformClick()
 
         Assert.Single(Directory.GetFiles(ServiceFolder, "config.zip.bak*"))
@@ -96,6 +97,7 @@ Public Class SettingsTests
         Assert.Equal("reports@example.test", Main.senderEmail)
         Assert.Equal("127.0.0.1", Main.smtpServer)
         Assert.Equal(2525, Main.portNumber)
+        Assert.Equal(Today.AddHours(6), Main.sendDeliveryTime)
         Assert.Equal(2L * 60000, Constants.TIMER_INTERVAL)
     End Sub
 
