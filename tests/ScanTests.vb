@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 
-''' <summary>Job 5: the delivery scan, run by the form's timer, and the rules it rests on.</summary>
+''' <summary>The delivery scan, run by the form's timer, and the rules it rests on.</summary>
 Public Class ScanTests
     Implements IDisposable
 

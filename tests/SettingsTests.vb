@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 
-''' <summary>Jobs 1 to 4: the start, the send-emails box, and the two Save buttons.</summary>
+''' <summary>The start, the send-emails box, and the two Save buttons.</summary>
 Public Class SettingsTests
     Implements IDisposable
 
