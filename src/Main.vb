@@ -362,13 +362,13 @@ Public Class Main
                             '*********************************************************************
                             Select Case myReader.GetValue(6)  'report frequency
                                 ' Daily: always due, one day of data.
-                                Case 1.0
+                                Case Constants.DAILY
                                     bIsTimerTestToSend = True
                                     iNumberOfDaysToGet = 1
 
                                     'test weekly
 
-                                Case 7.1        'if monday
+                                Case Constants.WEEKLY_MONDAY        'if monday
 
                                     ' Weekly on Monday, seven days of data; a forced row is due on
                                     ' any day.
@@ -376,13 +376,13 @@ Public Class Main
                                         Or Now.DayOfWeek = DayOfWeek.Monday
                                     iNumberOfDaysToGet = 7
 
-                                Case 7.6      'if saturday
+                                Case Constants.WEEKLY_SATURDAY      'if saturday
 
                                     bIsTimerTestToSend = SelectingFlaggedReports <> 0 _
                                         Or Now.DayOfWeek = DayOfWeek.Saturday
                                     iNumberOfDaysToGet = 7
 
-                                Case 15.0         'is the 16th of the month
+                                Case Constants.TWICE_MONTHLY         'is the 16th of the month
                                     'check if currently in midsection of the month
                                     'must select this if: 
                                     'i. this month has > 30 days
@@ -424,7 +424,7 @@ Public Class Main
                                         End If
                                     End If
 
-                                Case 30.0                'is end-of-month
+                                Case Constants.MONTHLY                'is end-of-month
                                     'and end of this month 7 days prior to the 1st day of the next month
                                     ' get a start of month, fast forward 7 days,  get days per month of 7-back far, and that is the number of days to process
                                     bIsTimerTestToSend = SelectingFlaggedReports <> 0 _
@@ -437,7 +437,7 @@ Public Class Main
                                     midoftomorrow = DateAdd(DateInterval.Day, -7, midoftomorrow)
                                     iNumberOfDaysToGet = DateTime.DaysInMonth(midoftomorrow.Year, midoftomorrow.Month)
 
-                                Case 90.0               'is end-of-quarter
+                                Case Constants.QUARTERLY               'is end-of-quarter
                                     'and end of the quarter are the 15th of July, Oct, Jan, and April
                                     ' Once in each of these months: the last send must be before its 1st.
                                     bIsTimerTestToSend = SelectingFlaggedReports <> 0 Or (Now.Month = 1 Or Now.Month = 4 _
@@ -628,7 +628,7 @@ Public Class Main
             End If
             ' Minutes to milliseconds: 30 gives 1,800,000; the designer range of 1 to 60 gives
             ' 60,000 to 3,600,000.
-            Constants.TIMER_INTERVAL = CLng(scanInterval.Value * 60000)
+            Constants.TIMER_INTERVAL = CLng(scanInterval.Value * Constants.ONE_MINUTE_IN_MILLISECONDS)
             myWriter.WriteLine("interval" & "=" & scanInterval.Value)
             myWriter.Close()
             File.AppendAllText(LogFileName, Format(Now, "hh:mm:sst").ToLower & ": " & "Updated Credentials File" & System.Environment.NewLine)
