@@ -123,8 +123,8 @@ Module DataAccess
             openDB = False
 
             Dim strConnectionString As String
-            Dim b As New FbConnectionStringBuilder
-            With b
+            Dim connectionBuilder As New FbConnectionStringBuilder
+            With connectionBuilder
                 .DataSource = "localhost"
                 .Database = ROOT_FOLDER + "DorroTo\WebLink\System.3\_WEBLINK.FDB"
                 .UserID = "SYSDBA"
@@ -132,8 +132,7 @@ Module DataAccess
                 .Dialect = 3
             End With
 
-            Dim c As FbConnectionStringBuilder = New FbConnectionStringBuilder("User=SYSDBA;Password=YOUR_DB_PASSWORD;Database=C:\Program Files\DorroTo\WebLink\System.3\_WEBLINK.FDB;DataSource=localhost;Charset=NONE;")
-            strConnectionString = b.ToString()
+            strConnectionString = connectionBuilder.ToString()
 
             'This connection should be closed by the calling module
             thisConnection = New FbConnection(strConnectionString)

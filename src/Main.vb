@@ -351,12 +351,12 @@ Public Class Main
                         Else
                             Dim bIsTimerTestToSend As Boolean = SelectingFlaggedReports <> 0
                             Dim iNumberOfDaysToGet As Integer = 1
-                            Dim iCurrentDOM As Object = myReader.GetValue(6)
+                            Dim frequencyIndex As Object = myReader.GetValue(6)
 
-                            'this timestamp is related to the timestamp check 10 lines up.
-                            Dim default_timestamp As Boolean = True
+                            'USE_DEFAULT_TIMESPAN 0 asks WebLink for the frequency's number of days.
+                            Dim default_timespan As Boolean = True
                             If myReader.GetValue(8) = 0 Then
-                                default_timestamp = False
+                                default_timespan = False
                             End If
 
                             '*********************************************************************
@@ -433,9 +433,9 @@ Public Class Main
                                     ' The 1st of this month minus 7 days falls in the previous
                                     ' month, so the day count is that month's length, e.g. 28 or
                                     ' 29 when run in March.
-                                    Dim midoftomorrow As New Date(Now.Year, Now.Month, 1)
-                                    midoftomorrow = DateAdd(DateInterval.Day, -7, midoftomorrow)
-                                    iNumberOfDaysToGet = DateTime.DaysInMonth(midoftomorrow.Year, midoftomorrow.Month)
+                                    Dim dayInPreviousMonth As New Date(Now.Year, Now.Month, 1)
+                                    dayInPreviousMonth = DateAdd(DateInterval.Day, -7, dayInPreviousMonth)
+                                    iNumberOfDaysToGet = DateTime.DaysInMonth(dayInPreviousMonth.Year, dayInPreviousMonth.Month)
 
                                 Case Constants.QUARTERLY               'is end-of-quarter
                                     'and end of the quarter are the 15th of July, Oct, Jan, and April
@@ -449,13 +449,13 @@ Public Class Main
                             End Select
                             'get the attachment in an email
 
-                            Dim bOnlyReportsToRun1 As Boolean = Not My.Forms.Main.chkSendEmails.Checked
+                            Dim bOnlyReportsToRun As Boolean = Not My.Forms.Main.chkSendEmails.Checked
 
                             Dim email_address_is_DBNULL As Boolean = IsDBNull(myReader.GetValue(5))
                             If (bIsTimerTestToSend = True) Then
                                 ' With emailing off the report is only run; else the user needs an
                                 ' address and every mail setting must be filled in.
-                                If (bOnlyReportsToRun1 = True) Or
+                                If (bOnlyReportsToRun = True) Or
                          (email_address_is_DBNULL = False And Not (
                          senderPassword = "" Or
                          senderEmail = "" Or
@@ -470,14 +470,14 @@ Public Class Main
                                         System.IO.File.AppendAllText(LogFileName, Format(Now, "hh:mm:sst").ToLower & ": senderEmail  = " & senderEmail & vbCrLf)
                                     End If
 
-                                    ' Not bOnlyReportsToRun1 passes whether emailing is switched
+                                    ' Not bOnlyReportsToRun passes whether emailing is switched
                                     ' on; column 4 is the user id.
                                     Dim errmessage As String = Reports.sendReport(myReader.GetValue(0), myReader.GetValue(1),
                                                              myReader.GetValue(5),
                                                              iNumberOfDaysToGet, doSSL, returnemail, smtpServer, portNumber,
-                                                             senderEmail, senderPassword, iCurrentDOM, default_timestamp,
-                                                             Not bOnlyReportsToRun1, myReader.GetValue(4))
-                                    If DEBUG_MODE_LINE_DETAIL = True And bOnlyReportsToRun1 = False Then
+                                                             senderEmail, senderPassword, frequencyIndex, default_timespan,
+                                                             Not bOnlyReportsToRun, myReader.GetValue(4))
+                                    If DEBUG_MODE_LINE_DETAIL = True And bOnlyReportsToRun = False Then
                                         System.IO.File.AppendAllText(LogFileName, Format(Now, "hh:mm:sst").ToLower & ": """ & myReader.GetValue(1) & """ emailed to " & myReader.GetValue(5) & ", for " & myReader.GetValue(4) & " (" & myReader.GetValue(2) & ")" & vbCrLf)
                                     End If
                                     bFirstV = False
