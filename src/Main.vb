@@ -157,22 +157,7 @@ Public Class Main
                                             ByVal myEventArgs As EventArgs) _
                                             Handles localTimer.Tick
 
-        Dim bFirstV As Boolean
-        Dim bNeedTodo As Boolean = False
-        Dim iNowDay As Integer = Now.Day
-        Dim iNowDOW As Integer
-
-        Dim iRC As Integer
-
-        Dim bCurrentWED As Boolean
-        Dim bCurrentMON As Boolean
-        Dim bCurrentQTR As Boolean
-
-        bFirstV = True
-        bCurrentWED = False
-
         Dim freqFilter As Double
-        Dim dtTimeFilter As Date
 
         Try
             LogFileName = LogFilePath & "Scheduled_Reports" & Format(Now, "_MM_dd_yyyy") & ".log"
@@ -283,7 +268,6 @@ Public Class Main
             If skipIfTooEarly = False Then
 
                 If DataAccess.openDB(mainDBconnection) = True Then
-                    bNeedTodo = True
                     '********************************************
                     'here, we select records based on SQL
                     Dim sSQL As String
@@ -309,9 +293,6 @@ Public Class Main
                     Dim myReader As FbDataReader
                     myReader = firebirdCommand.ExecuteReader()
 
-                    Dim iHandle As Integer
-                    Dim ctlNumber As Object
-                    Dim user_name As String
                     Dim SelectingFlaggedReports As Integer
                     'cycle thru reports
                     While myReader.Read()
@@ -325,10 +306,6 @@ Public Class Main
                         '7=lastSend (timestamp), 
                         '8=useDefaultTimespan
 
-                        ctlNumber = myReader.GetValue(0)
-
-
-                        user_name = ctlNumber.ToString
                         SelectingFlaggedReports = 0
                         ' A null or non-numeric FORCE_SEND counts as not forced.
                         If IsDBNull(myReader.Item("FORCE_SEND")) = False AndAlso
@@ -480,7 +457,6 @@ Public Class Main
                                     If DEBUG_MODE_LINE_DETAIL = True And bOnlyReportsToRun = False Then
                                         System.IO.File.AppendAllText(LogFileName, Format(Now, "hh:mm:sst").ToLower & ": """ & myReader.GetValue(1) & """ emailed to " & myReader.GetValue(5) & ", for " & myReader.GetValue(4) & " (" & myReader.GetValue(2) & ")" & vbCrLf)
                                     End If
-                                    bFirstV = False
                                     ' Column 3 (SUBINDEX) keys both updates. IndexOf must be above
                                     ' 0, so a message that begins with "does not exist" goes to
                                     ' the log branch instead of setMissing.
@@ -597,10 +573,6 @@ Public Class Main
     ''' config.txt, then deletes it in the Finally on every path.
     ''' </summary>
     Private Sub saveButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles saveButton.Click
-        Dim tempdir As String = Path.GetTempPath()
-
-        Dim updatepassword As String = "no"
-
         Try
             ' Deleted first because the writer opens in append mode and would otherwise add to old
             ' lines.
