@@ -85,7 +85,7 @@ Public Class Main
             Dim BasicProcessInfo As New ProcessStartInfo
             BasicProcessInfo.FileName = zipExeFileName
             BasicProcessInfo.WorkingDirectory = Constants.ROOT_FOLDER & "DorroTo\EmailCSV Service"
-            BasicProcessInfo.Arguments() = " e config.zip -y config.txt"
+            BasicProcessInfo.Arguments = " e config.zip -y config.txt"
             BasicProcessInfo.WindowStyle = ProcessWindowStyle.Hidden
             ' With no -p, 7-Zip asks for the password on its input, where no process list shows it.
             BasicProcessInfo.UseShellExecute = False
@@ -631,7 +631,7 @@ Public Class Main
             'this block of code to deal with compression of file
             BasicProcessInfo.FileName = zipExeFileName
             BasicProcessInfo.WorkingDirectory = Constants.ROOT_FOLDER & "DorroTo\EmailCSV Service"
-            BasicProcessInfo.Arguments() = " a config.zip -y -p config.txt"
+            BasicProcessInfo.Arguments = " a config.zip -y -p config.txt"
             BasicProcessInfo.WindowStyle = ProcessWindowStyle.Hidden
             ' -p with no value makes 7-Zip read the password from its input, where no process list
             ' shows it.
